@@ -1,0 +1,38 @@
+Module Paths
+    ''' <summary>
+    ''' Returns the menu resources folder. In design mode, or when running from a folder containing
+    ''' "\_Compilado" or "Proyectos\En curso\", a fixed network folder is used instead.
+    ''' </summary>
+    Function AppPath() As String
+        Dim LugarAplicacion As String
+
+        If Not CrearOpcionesMenu.V_ModoDiseño Then
+            LugarAplicacion = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location)
+            Dim iLugar As Integer
+
+            iLugar = LugarAplicacion.IndexOf("\_Compilado")
+            If iLugar > 0 Then
+                LugarAplicacion = "\\192.168.1.202\SDELSOL-Desarrollo\SDELSOL-Desarrollo\Proyectos\En curso\Suite 2016\SuiteWELTEVAN\_Compilado"
+            Else
+                iLugar = LugarAplicacion.IndexOf("Proyectos\En curso\")
+                If iLugar > 0 Then
+                    LugarAplicacion = "\\192.168.1.202\SDELSOL-Desarrollo\SDELSOL-Desarrollo\Proyectos\En curso\Suite 2016\SuiteWELTEVAN\_Compilado"
+                Else
+                    'En excplotación
+                    iLugar = LugarAplicacion.IndexOf("\bin\")
+                    ' A match at position 0 is ignored. Example: "C:\App\bin\Debug" returns
+                    ' "C:\App\", without "\Recursos\Menús" appended.
+                    If iLugar > 0 Then
+                        LugarAplicacion = LugarAplicacion.Substring(0, iLugar)
+                        Return LugarAplicacion & "\"
+                    End If
+                End If
+            End If
+        Else
+            LugarAplicacion = "\\192.168.1.202\SDELSOL-Desarrollo\SDELSOL-Desarrollo\Proyectos\En curso\Suite 2016\SuiteWELTEVAN\_Compilado"
+        End If
+
+        Return LugarAplicacion & "\Recursos\Menús"
+
+    End Function
+End Module
