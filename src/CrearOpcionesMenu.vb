@@ -59,7 +59,7 @@ Module CrearOpcionesMenu
         Return New OpcionesMenu() With {.ID = ID, .Nombre = Nombre,
                                         .Descripcion = Descripcion, .ToolTip = ToolTip, .Tipo = Tipo, .Icono = Icono, .TamaIco = TamaIco, .SoloIcono = SoloIcono,
                                         .Separador = Separador, .ShortCut = ShortCut, .Visible = Visible, .ClienteEspecial = ClienteEspecial,
-                                        .RepetirEnSplit = True, .IDPadre = IDPadre}
+                                        .RepetirEnSplit = RepetirEnSplit, .IDPadre = IDPadre}
     End Function
 
 
@@ -75,7 +75,7 @@ Module CrearOpcionesMenu
         Return New OpcionesMenu() With {.ID = ID, .Nombre = Nombre,
                                         .Descripcion = Descripcion, .ToolTip = ToolTip, .Tipo = Tipo, .Icono = Icono, .TamaIco = TamaIco, .SoloIcono = SoloIcono,
                                         .Separador = Separador, .ShortCut = ShortCut, .Visible = Visible, .ClienteEspecial = ClienteEspecial,
-                                        .RepetirEnSplit = True, .IDPadre = IDPadre, .Presionado = Presionado}
+                                        .RepetirEnSplit = RepetirEnSplit, .IDPadre = IDPadre, .Presionado = Presionado}
     End Function
 
 

@@ -1,7 +1,8 @@
 Module Paths
     ''' <summary>
     ''' Returns the menu resources folder. In design mode, or when running from a folder containing
-    ''' "\_Compilado" or "Proyectos\En curso\", a fixed network folder is used instead.
+    ''' "\_Compilado" or "Proyectos\En curso\", the development folder in
+    ''' My.Settings.CarpetaDesarrollo is used instead.
     ''' </summary>
     Function AppPath() As String
         Dim LugarAplicacion As String
@@ -12,11 +13,11 @@ Module Paths
 
             iLugar = LugarAplicacion.IndexOf("\_Compilado")
             If iLugar > 0 Then
-                LugarAplicacion = "\\192.168.1.202\SDELSOL-Desarrollo\SDELSOL-Desarrollo\Proyectos\En curso\Suite 2016\SuiteWELTEVAN\_Compilado"
+                LugarAplicacion = My.Settings.CarpetaDesarrollo
             Else
                 iLugar = LugarAplicacion.IndexOf("Proyectos\En curso\")
                 If iLugar > 0 Then
-                    LugarAplicacion = "\\192.168.1.202\SDELSOL-Desarrollo\SDELSOL-Desarrollo\Proyectos\En curso\Suite 2016\SuiteWELTEVAN\_Compilado"
+                    LugarAplicacion = My.Settings.CarpetaDesarrollo
                 Else
                     'En excplotación
                     iLugar = LugarAplicacion.IndexOf("\bin\")
@@ -29,7 +30,7 @@ Module Paths
                 End If
             End If
         Else
-            LugarAplicacion = "\\192.168.1.202\SDELSOL-Desarrollo\SDELSOL-Desarrollo\Proyectos\En curso\Suite 2016\SuiteWELTEVAN\_Compilado"
+            LugarAplicacion = My.Settings.CarpetaDesarrollo
         End If
 
         Return LugarAplicacion & "\Recursos\Menús"

@@ -93,9 +93,9 @@ Partial Public Class cl_Ribbon
         If IDTab = ContextTabs.sNONE Then Exit Sub
         Dim LaOpcion As OpcionesMenu
         ' Entries whose Objeto is Nothing are skipped. Every other contextual group is hidden and
-        ' the requested one is shown further down.
+        ' the requested one is shown further down; the rest of the ribbon is left as it is.
         For Each Opc In ListaID.Where(Function(Opcion) Opcion.Objeto IsNot Nothing)
-            If Opc.ID <> IDTab Then Opc.Objeto.visible = False
+            If Opc.ID <> IDTab And TypeOf Opc.Objeto Is RibbonContextualTabGroup Then Opc.Objeto.visible = False
             If TypeOf Opc.Objeto Is RibbonContextualTabGroup Then
                 ' This pass also covers the tab being activated, because the type test does not
                 ' check the ID. The shortcuts assigned below must therefore come after it, or they
@@ -178,7 +178,7 @@ Partial Public Class cl_Ribbon
         Dim LaOpcion As OpcionesMenu
         ' This uses the same lookup as prc_ActivaTabContext, but a null Objeto here only skips the
         ' hiding step instead of failing.
-        Dim op As OpcionesMenu = ListaID.Where(Function(Opcion) Opcion.ID = IDTab).Take(1)(0)
+        Dim op As OpcionesMenu = MiOpcion(IDTab)
         If op.Objeto IsNot Nothing Then
             op.Objeto.visible = False
             If TypeOf op.Objeto Is RibbonContextualTabGroup Then
@@ -222,11 +222,11 @@ Partial Public Class cl_Ribbon
             End If
         End If
 
-        ' This stays in effect until the end of the Sub. If there is no sARTICULO entry or its
+        ' This stays in effect until the end of the Sub. If there is no articles entry or its
         ' Objeto is Nothing, the failure is swallowed. Err.Number is then non-zero and the
         ' shortcut pass below is skipped.
         On Error Resume Next
-        Dim opArticulo As OpcionesMenu = ListaID.Where(Function(Opcion) Opcion.ID = ContextTabs.sARTICULO).Take(1)(0)
+        Dim opArticulo As OpcionesMenu = ListaID.Where(Function(Opcion) Opcion.ID = ContextTabs.GestionArticulos).Take(1)(0)
         ' Selected is set late bound on Objeto. Afterwards the article group's shortcuts are
         ' assigned with the same rules as above.
         opArticulo.Objeto.Selected = True

@@ -15,7 +15,8 @@ Partial Public Class cl_Ribbon
     ''' the chosen block are shown, and the first one met is selected.
     ''' </summary>
     Public Sub prc_TabsVisibles(TabsVisibles As TabsVisibles)
-        Dim L = From c In ListaID Where c.ID >= 10000
+        ' Only tabs and contextual tabs are shown or hidden; their groups and buttons follow them.
+        Dim L = From c In ListaID Where c.ID >= 10000 And (c.Tipo = OpcionesMenu.TipoControl.tTab Or c.Tipo = OpcionesMenu.TipoControl.tTabContext)
         Dim W_POrDefecto As Boolean = True
 
         Dim W_1 As Integer = 0
@@ -104,7 +105,7 @@ Partial Public Class cl_Ribbon
                         End If
                         W_1 = 60000
                         W_2 = 69999
-                    ' Any other value hides every entry from 10000 up and leaves W_1 and W_2 at 0.
+                    ' Any other value hides every tab from 10000 up and leaves W_1 and W_2 at 0.
                     ' Then only ID 0 gets shortcuts, unless m_OpcionRibbon is set.
                     Case Else
                         If I.ID >= 10000 Then
@@ -237,11 +238,12 @@ finP:
             Dim IcoZip As cl_Iconos = New cl_Iconos(N)
             Dim W_Ico As Icon
             If Tama = 0 Or EnPopUp Then
-                W_Ico = IcoZip.Icono(cl_Iconos.TipoIcono.Size16)
+                W_Ico = IcoZip.EncuentraIcono(cl_Iconos.TipoIcono.Size16)
             Else
-                W_Ico = IcoZip.Icono(cl_Iconos.TipoIcono.Size32)
+                W_Ico = IcoZip.EncuentraIcono(cl_Iconos.TipoIcono.Size32)
             End If
             N.Close() : N = Nothing : IcoZip.Dispose()
+            cIconos.Add(W_Ico, Icono & IIf(EnPopUp Or Tama = 0, "16", ""))
             TimIconosSuma += TimIconos.ElapsedTicks
             Return W_Ico
         Catch ex As Exception

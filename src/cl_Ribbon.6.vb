@@ -48,9 +48,9 @@ Partial Public Class cl_Ribbon
         Dim oMenu As OpcionesMenu
 
 
-        ' Clicks count only while the first tab of the first context-tab option is selected; with
-        ' that tab unselected every button click is dropped here.
-        oMenu = (From c As OpcionesMenu In ListaID Where (c.Tipo = OpcionesMenu.TipoControl.tTabContext) Take 1)(0)
+        ' A click on a contextual tab counts only while that tab is selected. A control on any
+        ' other tab finds no entry here and is not checked.
+        oMenu = (From c As OpcionesMenu In ListaID Where (c.Tipo = OpcionesMenu.TipoControl.tTabContext AndAlso c.Objeto.Tabs(0) Is sandbox_x.Tab)).FirstOrDefault
 
         If oMenu.Tipo = OpcionesMenu.TipoControl.tTabContext Then
             If oMenu.Objeto.Tabs(0).selected = False Then
@@ -517,9 +517,9 @@ Partial Public Class cl_Ribbon
     End Property
 
     ''' <summary>
-    ''' Read-only by name. Visibility can only be set through the ID overload.
+    ''' Visibility by name. An empty or unknown name reads False and is ignored when set.
     ''' </summary>
-    Public ReadOnly Property Visible(ByVal Nombre As String) As Boolean
+    Public Property Visible(ByVal Nombre As String) As Boolean
         Get
             If Nombre = "" Then
                 Return False
@@ -535,6 +535,20 @@ Partial Public Class cl_Ribbon
             End If
 
         End Get
+        Set(ByVal value As Boolean)
+
+            If Nombre <> "" Then
+                Try
+                    ' The name is checked first so MiOpcion is called only for existing
+                    ' options. Objeto is an Object, so visible is set through late binding.
+                    ' Empty names are ignored, and any error is swallowed.
+                    If Me.ListaID.Where(Function(Opc As OpcionesMenu) Opc.Nombre = Nombre).Count > 0 Then
+                        Me.MiOpcion(Nombre).Objeto.visible = value
+                    End If
+                Catch ex As Exception
+                End Try
+            End If
+        End Set
 
     End Property
 

@@ -8,6 +8,7 @@ Partial Public Class cl_Ribbon
     Public Delegate Sub AsignarRibbonDelegado(ByVal RibbonAsociado As C1.Win.C1Ribbon.C1Ribbon)
 
     Public Enum ContextTabs As Integer
+        sNONE = 0
         GestionArticulos = 15000
         GestionClientes = 15200
         GestionProveedores = 15400
@@ -206,22 +207,6 @@ Partial Public Class cl_Ribbon
 #Region " Visibilidad de botones y separadores "
 
 
-    Public WriteOnly Property Visible(ByVal Nombre As String) As Boolean
-        Set(ByVal value As Boolean)
-
-            If Nombre <> "" Then
-                Try
-                    ' The name is checked first so MiOpcion is called only for existing
-                    ' options. Objeto is an Object, so visible is set through late binding.
-                    ' Empty names are ignored, and any error is swallowed.
-                    If Me.ListaID.Where(Function(Opc As OpcionesMenu) Opc.Nombre = Nombre).Count > 0 Then
-                        Me.MiOpcion(Nombre).Objeto.visible = value
-                    End If
-                Catch ex As Exception
-                End Try
-            End If
-        End Set
-    End Property
 
     Public WriteOnly Property VisibleSeparador(ByVal ID As Integer) As Boolean
         Set(ByVal value As Boolean)

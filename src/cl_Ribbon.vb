@@ -36,7 +36,11 @@ Partial Public Class cl_Ribbon : Implements IDisposable
             Log.WriteLine(Texto)
         End Using
     End Sub
-    Event Ribbon_ProgresoCreacion As Ribbon_ProgresoCreacionEventHandler
+    ''' <summary>
+    ''' Raised as each option is created. It is Shared because creation runs inside the
+    ''' constructor, before a host could handle an instance event.
+    ''' </summary>
+    Shared Event Ribbon_ProgresoCreacion As Ribbon_ProgresoCreacionEventHandler
 
     Private Shared cIconos As New Collection
     Private CargaFinalizada As Boolean = False
@@ -157,12 +161,16 @@ Partial Public Class cl_Ribbon : Implements IDisposable
         If RibbonAsociado.InvokeRequired Then
             Dim Ret As New AsignarRibbonDelegado(AddressOf ad)
             Ret.Invoke(RibbonAsociado)
+            VarRet = MiRibbon
         Else
             VarRet = RibbonAsociado
         End If
 
         Return VarRet
     End Function
+    Private Sub ad(ByVal RibbonAsociado As C1Ribbon)
+        MiRibbon = RibbonAsociado
+    End Sub
 
     ''' <summary>
     ''' The fonts and brushes are shared and created only once. Instances built later reuse them.
@@ -259,6 +267,7 @@ Partial Public Class cl_Ribbon : Implements IDisposable
         ' recently created or selected for it, so every parent must come before its children.
         For Each ActualRibbon As OpcionesMenu In F_IDAux
             Contador = Contador + 1
+            RaiseEvent Ribbon_ProgresoCreacion(Contador, F_IDAux.Count)
             If ActualRibbon.IDPadre <> 0 Then
                 ' The collection is keyed by the ID as a string. If the parent ID is not a key,
                 ' nothing is selected and the child goes into whatever containers the previous
