@@ -269,11 +269,11 @@ Partial Public Class cl_Ribbon : Implements IDisposable
             Contador = Contador + 1
             RaiseEvent Ribbon_ProgresoCreacion(Contador, F_IDAux.Count)
             If ActualRibbon.IDPadre <> 0 Then
-                ' The collection is keyed by the ID as a string. If the parent ID is not a key,
-                ' nothing is selected and the child goes into whatever containers the previous
-                ' entries left current.
-                If F_IDAux.Contains(ActualRibbon.IDPadre.ToString) Then
-                    OpcionPadreRibbon = F_IDAux(ActualRibbon.IDPadre.ToString)
+                ' F_ID holds the entries already built, with their control in Objeto, keyed by the
+                ' ID as a string. If the parent ID is not a key, nothing is selected and the child
+                ' goes into whatever containers the previous entries left current.
+                If F_ID.Contains(ActualRibbon.IDPadre.ToString) Then
+                    OpcionPadreRibbon = F_ID(ActualRibbon.IDPadre.ToString)
 
                     ' A numeric parent name gets an "s" prefix for the lookup, so parent "120" is
                     ' looked up as "s120".

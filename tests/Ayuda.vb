@@ -6,8 +6,8 @@ Imports System.Reflection
 Friend Module Ayuda
 
     ''' <summary>The full ribbon built from the shipped menus over a new stand-in C1Ribbon.</summary>
-    Friend Function fnc_Ribbon(Optional ByVal ClienteEspecial As String = "") As cl_Ribbon
-        Return New cl_Ribbon(New C1Ribbon, "", "", False, ClienteEspecial, "0;116;200")
+    Friend Function fnc_Ribbon(Optional ByVal R As C1Ribbon = Nothing, Optional ByVal ClienteEspecial As String = "") As cl_Ribbon
+        Return New cl_Ribbon(If(R, New C1Ribbon), "", "", False, ClienteEspecial, "0;116;200")
     End Function
 
     ''' <summary>The control that the ribbon built for an option.</summary>
