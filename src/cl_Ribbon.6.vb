@@ -62,7 +62,7 @@ Partial Public Class cl_Ribbon
         Try
             ' The sender is matched by reference against the registered controls. A sender that
             ' was never registered throws here and is swallowed, so no event is raised.
-            oMenu = (From c As OpcionesMenu In ListaID Where (c.Objeto Is sender) Take 1)(0)
+            oMenu = (From c As OpcionesMenu In ListaID Where (c.Objeto Is sender)).First
 
             ' IDs below 10000 go to the suite path and the rest to the plain path, so 9999 is a
             ' suite option and 10000 is not. Both paths raise Ribbon_Click with the same option,
