@@ -62,7 +62,8 @@ Namespace Global.sWELTEVAN
             Dim Formulario As Form = FindForm()
             If Formulario IsNot Nothing Then
                 Formulario.Controls.Add(mItemsCombo)
-                mItemsCombo.Location = Formulario.PointToClient(PointToScreen(Point.Empty))
+                Dim Punto As Point = Formulario.PointToClient(PointToScreen(Point.Empty))
+                mItemsCombo.Location = New Point(Math.Min(Punto.X, Formulario.ClientSize.Width - mItemsCombo.Width), Punto.Y)
                 mItemsCombo.Height = mItemsCombo.ItemHeight * Math.Min(mIDs.Count, 10) + 4
                 mItemsCombo.BringToFront()
             End If
