@@ -221,7 +221,7 @@ Namespace C1.Win.C1Ribbon
     Public Class RibbonToggleGroup
         Inherits RibbonItem
         Public ReadOnly Items As New RibbonCollection(Of RibbonItem)(Me)
-        Public Property AllowAllButtonsUp As Boolean = True
+        Public Property AllowAllButtonsUp As Boolean
     End Class
 
     Public Class RibbonSeparator
