@@ -80,9 +80,9 @@ Namespace C1.Win.C1Ribbon
         Protected Overrides Sub InsertItem(ByVal Index As Integer, ByVal Elemento As T)
             MyBase.InsertItem(Index, Elemento)
             Elemento.Parent = mContenedor
-            Dim Ribbon = Elemento.Ribbon
             Dim Host = TryCast(CObj(Elemento), RibbonControlHost)
-            If Host IsNot Nothing AndAlso Ribbon IsNot Nothing Then
+            Dim Ribbon = If(Host Is Nothing, Nothing, Host.Ribbon)
+            If Ribbon IsNot Nothing Then
                 Dim Hospedado As Control = Host.Hospedado
                 Hospedado.Anchor = AnchorStyles.Top Or AnchorStyles.Right
                 Hospedado.Location = New Point(Ribbon.Width - Hospedado.Width - 4, 4)
@@ -91,7 +91,7 @@ Namespace C1.Win.C1Ribbon
         End Sub
 
         Public Sub ClearAndDisposeTabs()
-            For Each Elemento In Me.ToList
+            For Each Elemento In Me
                 Elemento.Dispose()
             Next
             Clear()
