@@ -5,10 +5,9 @@ Public Class cl_Iconos
     Implements IDisposable
 
     ''' <summary>
-    ''' Shared by every instance and read by the nested classes; a new cl_Iconos replaces it, and
-    ''' Dispose on any instance closes it for all of them.
+    ''' This instance's icon file; the nested classes are handed it when they read their headers.
     ''' </summary>
-    Protected Shared icoStream As IO.MemoryStream
+    Protected icoStream As IO.MemoryStream
 
     Private icoCabecera As iconCabecera
     Private icons As New ArrayList
@@ -19,7 +18,7 @@ Public Class cl_Iconos
         Public Tipo As Short
         Public nIconos As Short
 
-        Public Sub New()
+        Public Sub New(ByVal icoStream As IO.MemoryStream)
             ' Reads the 6 byte ICO header (reserved, type, image count) from the start of the
             ' stream.
             Dim reader As New IO.BinaryReader(icoStream)     '' Inicia el objeto binario
@@ -41,7 +40,7 @@ Public Class cl_Iconos
         Public nBytes As Integer
         Public ImageOffset As Integer
 
-        Public Sub New(ByVal Index As Integer)
+        Public Sub New(ByVal Index As Integer, ByVal icoStream As IO.MemoryStream)
             ' Reads one 16 byte directory entry at the current position, so entries must be built
             ' in file order straight after the header; Index is not used.
             Dim reader As New IO.BinaryReader(icoStream)
@@ -178,10 +177,10 @@ Public Class cl_Iconos
     Public Sub New(ByVal ms As IO.MemoryStream)
         icoStream = ms
         icoStream.Position = 0
-        icoCabecera = New iconCabecera
+        icoCabecera = New iconCabecera(icoStream)
         ' Reads nIconos entries in sequence; a count of zero or less leaves the list empty.
         For f As Integer = 1 To icoCabecera.nIconos
-            icons.Add(New iconEntry(f - 1))
+            icons.Add(New iconEntry(f - 1, icoStream))
         Next
     End Sub
     'Destructor de clase para su correcto desecho

@@ -112,6 +112,8 @@ Public Class ControlesTests
     <Fact>
     Public Sub EligeElIconoDe16oDe32()
         Using Iconos As New cl_Iconos(fnc_Ico(Color.Red, Color.Blue))
+            Using Otro As New cl_Iconos(fnc_Ico(Color.Green))
+            End Using
             Dim Pequeno = Iconos(cl_Iconos.TipoIcono.Size16)
             Dim Grande = Iconos(cl_Iconos.TipoIcono.Size32)
             Assert.Equal(New Size(16, 16), Pequeno.Size)
