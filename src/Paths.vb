@@ -21,11 +21,11 @@ Module Paths
                 Else
                     'En excplotación
                     iLugar = LugarAplicacion.IndexOf("\bin\")
-                    ' A match at position 0 is ignored. Example: "C:\App\bin\Debug" returns
-                    ' "C:\App\", without "\Recursos\Menús" appended.
+                    ' A match at position 0 is ignored. Example: "C:\App\bin\Debug" gives
+                    ' "C:\App\Recursos\Menús".
                     If iLugar > 0 Then
                         LugarAplicacion = LugarAplicacion.Substring(0, iLugar)
-                        Return LugarAplicacion & "\"
+                        Return LugarAplicacion & "\Recursos\Menús"
                     End If
                 End If
             End If
