@@ -160,7 +160,7 @@ Partial Public Class cl_Ribbon : Implements IDisposable
 
         If RibbonAsociado.InvokeRequired Then
             Dim Ret As New AsignarRibbonDelegado(AddressOf ad)
-            Ret.Invoke(RibbonAsociado)
+            RibbonAsociado.Invoke(Ret, RibbonAsociado)
             VarRet = MiRibbon
         Else
             VarRet = RibbonAsociado

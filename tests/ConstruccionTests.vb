@@ -136,7 +136,9 @@ Public Class ConstruccionTests
         Dim Devuelto As C1Ribbon = Nothing
         Dim Hilo As New Threading.Thread(Sub() Devuelto = Menu.fnc_AsignarRibbon(R))
         Hilo.Start()
-        Hilo.Join()
+        Do While Hilo.IsAlive
+            Application.DoEvents()
+        Loop
         Assert.Same(R, Devuelto)
     End Sub
 
