@@ -110,7 +110,7 @@ Partial Public Class cl_Ribbon
                             CType(ele, C1.Win.C1Ribbon.RibbonSplitButton).ShortcutKeys = Keys.None
                             For Each Hijo In CType(ele, C1.Win.C1Ribbon.RibbonSplitButton).Items
                                 If TypeOf Hijo Is RibbonButton Then
-                                    CType(Hijo, C1.Win.C1Ribbon.RibbonButton).ShortcutKeys = fnc_ShortCutKeys(LaOpcion.ShortCut)
+                                    CType(Hijo, C1.Win.C1Ribbon.RibbonButton).ShortcutKeys = Keys.None
                                 End If
                             Next
                         End If
