@@ -221,8 +221,8 @@ Partial Public Class cl_Ribbon
         If TypeOf MiID.Objeto Is RibbonToggleGroup Then
 
             ' ToArray takes a snapshot, so removing entries from ListaID inside the loop does not
-            ' disturb the iteration. The name match is a prefix match.
-            Dim MiModelo As OpcionesMenu() = Me.ListaID.FindAll(Function(z) z.Nombre.StartsWith(parametro)).ToArray
+            ' disturb the iteration. The name match is a prefix match among this group's buttons.
+            Dim MiModelo As OpcionesMenu() = Me.ListaID.FindAll(Function(z) z.IDPadre = IDPadre AndAlso z.Nombre.StartsWith(parametro)).ToArray
             If MiModelo.Length > 0 Then
                 Dim MiControl As OpcionesMenu
                 For Each MiControl In MiModelo
@@ -452,7 +452,8 @@ Partial Public Class cl_Ribbon
         Dim Letra As String
         For Each Letra In Descripcion
             ' Characters are added while the measured width plus TextoAnchoExtra stays within
-            ' TextoAnchoMax. On overflow the line is cut back to its last space.
+            ' TextoAnchoMax. On overflow the line is cut back to its last space, or where it
+            ' overflows when it has none.
             If GraficoFuentes.MeasureString(Linea & Letra, FuenteRibbon).Width + TextoAnchoExtra > TextoAnchoMax Then
                 Dim i1 As Integer = Linea.Length - 1
                 Do While i1 >= 0
@@ -468,6 +469,8 @@ Partial Public Class cl_Ribbon
                     End If
                     i1 += -1
                 Loop
+                If Not Cortar Then Descripcion = Descripcion.Substring(Linea.Length)
+                Return Linea & IIf(Cortar, "...", "")
             Else
                 Linea &= Letra
             End If

@@ -231,7 +231,7 @@ Partial Public Class cl_Ribbon
                 F_IDAux = Nothing
 
                 F_ID.Clear()
-                F_IDAux = Nothing
+                F_ID = Nothing
 
                 ' After this the list is Nothing. The property getters then fall into their Catch
                 ' and return False or an empty string.
