@@ -152,7 +152,6 @@ Module CrearOpcionesMenu
 
         Dim Opcion As OpcionesMenu = Nothing
         Dim Lista As New Collection
-        Dim IDPadreGrupo As String = ""
 
         Dim ElementraizXML As XName = "NombreOpcion"
         Dim ElementosXML As XName = "Tab"
@@ -176,7 +175,6 @@ Module CrearOpcionesMenu
                     For Each xeSubopciones As XElement In xeOpciones.Elements(SubElementosXML)
 
                         Opcion = Nothing
-                        IDPadreGrupo = GrupoOpciones.Elements(SubElementosXML).@ID
                         prc_AgregaOpcion(Opcion, xeSubopciones, Lista, False)
 
                     Next
@@ -582,17 +580,13 @@ Module CrearOpcionesMenu
     ''' <returns>Collecion de Objetos Menu Opciones's</returns>
     Public Function fnc_OpcionesMenu(ByVal Programa As String, ByVal OpcionMenu As String) As Collection
 
-        Dim XMLMenuOpci As New XDocument
+        Dim XMLMenuOpci As XDocument
 
         Dim TextoXML As String
-        Dim AlturaAplicacion As Integer
 
         ' An empty OpcionMenu means the full menu for the permissions window comes from Menu.xml.
         ' Any other value means one block is read from MenuFicheros.xml.
         If OpcionMenu = "" Then   'Creamos las Solapas que aparecen en la ventana de PERMISOS
-
-            Dim RutaApp = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) ' APLICACION EN EXECUCION
-            AlturaAplicacion = RutaApp.IndexOf("\Pruebas_Form")
 
             ' ReadAllText throws if the file is missing.
             TextoXML = System.IO.File.ReadAllText(Paths.AppPath & "\Menu.xml")
@@ -632,21 +626,21 @@ Module CrearOpcionesMenu
     Private Sub prc_AgregaOpcion(ByRef Opcion As OpcionesMenu, ByVal Elemento As XElement, ByRef Opciones As Collection, Optional ByVal EsTab As Boolean = False)
 
         Dim AtributoXML As XName = "ID"
-        Dim ElementoXML As XName = "Nombre"
+        Dim ElementoNombre As XName = "Nombre"
         Dim ElementoDes As XName = "Descripción"
         Dim ElementoTip As XName = "ToolTip"
-        Dim ElementoTip2 As XName = "Tipo"
+        Dim ElementoTipo As XName = "Tipo"
         Dim ElementoCol As XName = "Color"
-        Dim ElementoI16 As XName = "Icono"
-        Dim ElementoT16 As XName = "TamaIco"
-        Dim ElementoI24 As XName = "SoloIcono"
+        Dim ElementoIcono As XName = "Icono"
+        Dim ElementoTamaIco As XName = "TamaIco"
+        Dim ElementoSoloIcono As XName = "SoloIcono"
         Dim ElementoSep As XName = "Separador"
         Dim ElemShortCut As XName = "ShortCut"
-        Dim ElementoSep2 As XName = "Visible"
-        Dim ElementoSep3 As XName = "RepetirEnSplit"
-        Dim ElementoSep4 As XName = "IDPadre"
-        Dim ElementoSep5 As XName = "Presionado"
-        Dim ElementoSep6 As XName = "ClienteEspecial"
+        Dim ElementoVisible As XName = "Visible"
+        Dim ElementoRepetirEnSplit As XName = "RepetirEnSplit"
+        Dim ElementoIDPadre As XName = "IDPadre"
+        Dim ElementoPresionado As XName = "Presionado"
+        Dim ElementoClienteEspecial As XName = "ClienteEspecial"
 
         ' The ID attribute goes through implicit conversion into Opcion.ID. Missing or non-numeric
         ' text fails here.
@@ -655,12 +649,12 @@ Module CrearOpcionesMenu
         ' Elements(...).Value gives the first matching child's text, or Nothing when there is
         ' none. Each block below therefore uses its default only when the child element is absent.
         ' An empty element yields "".
-        If Elemento.Elements(ElementoXML).Value Is Nothing Or EsTab Then
+        If Elemento.Elements(ElementoNombre).Value Is Nothing Or EsTab Then
             ' Tabs always use the ID attribute as their Nombre, even when a Nombre element is
             ' present.
             Opcion.Nombre = CStr(Elemento.Attribute(AtributoXML))
         Else
-            Opcion.Nombre = Elemento.Elements(ElementoXML).Value
+            Opcion.Nombre = Elemento.Elements(ElementoNombre).Value
         End If
 
         If Elemento.Elements(ElementoDes).Value Is Nothing Then
@@ -677,10 +671,10 @@ Module CrearOpcionesMenu
 
 
         ' Tipo must hold the numeric value of TipoControl. Without the element it is 0.
-        If Elemento.Elements(ElementoTip2).Value Is Nothing Then
+        If Elemento.Elements(ElementoTipo).Value Is Nothing Then
             Opcion.Tipo = 0
         Else
-            Opcion.Tipo = Elemento.Elements(ElementoTip2).Value
+            Opcion.Tipo = Elemento.Elements(ElementoTipo).Value
         End If
 
         ' A missing Color defaults to 4. For tabs it is the presence of Color, not its value, that
@@ -691,24 +685,24 @@ Module CrearOpcionesMenu
             Opcion.Color = Elemento.Elements(ElementoCol).Value
         End If
 
-        If Elemento.Elements(ElementoI16).Value Is Nothing Then
+        If Elemento.Elements(ElementoIcono).Value Is Nothing Then
             Opcion.Icono = ""
         Else
-            Opcion.Icono = Elemento.Elements(ElementoI16).Value
+            Opcion.Icono = Elemento.Elements(ElementoIcono).Value
         End If
 
-        If Elemento.Elements(ElementoT16).Value Is Nothing Then
+        If Elemento.Elements(ElementoTamaIco).Value Is Nothing Then
             Opcion.TamaIco = 0
         Else
             ' TamaIco, SoloIcono, Separador, Visible, IDPadre and Presionado are converted from
             ' text implicitly. Text that does not convert throws.
-            Opcion.TamaIco = Elemento.Elements(ElementoT16).Value
+            Opcion.TamaIco = Elemento.Elements(ElementoTamaIco).Value
         End If
 
-        If Elemento.Elements(ElementoI24).Value Is Nothing Then
+        If Elemento.Elements(ElementoSoloIcono).Value Is Nothing Then
             Opcion.SoloIcono = False
         Else
-            Opcion.SoloIcono = Elemento.Elements(ElementoI24).Value
+            Opcion.SoloIcono = Elemento.Elements(ElementoSoloIcono).Value
         End If
 
         If Elemento.Elements(ElementoSep).Value Is Nothing Then
@@ -724,36 +718,36 @@ Module CrearOpcionesMenu
         End If
 
         ' A missing Visible element means visible.
-        If Elemento.Elements(ElementoSep2).Value Is Nothing Then
+        If Elemento.Elements(ElementoVisible).Value Is Nothing Then
             Opcion.Visible = True
         Else
-            Opcion.Visible = Elemento.Elements(ElementoSep2).Value
+            Opcion.Visible = Elemento.Elements(ElementoVisible).Value
         End If
 
         ' The content of RepetirEnSplit is not read. Any such element, even one holding False,
         ' gives True.
-        If Elemento.Elements(ElementoSep3).Value Is Nothing Then
+        If Elemento.Elements(ElementoRepetirEnSplit).Value Is Nothing Then
             Opcion.RepetirEnSplit = False
         Else
             Opcion.RepetirEnSplit = True
         End If
 
-        If Elemento.Elements(ElementoSep4).Value Is Nothing Then
+        If Elemento.Elements(ElementoIDPadre).Value Is Nothing Then
             Opcion.IDPadre = 0
         Else
-            Opcion.IDPadre = Elemento.Elements(ElementoSep4).Value
+            Opcion.IDPadre = Elemento.Elements(ElementoIDPadre).Value
         End If
 
-        If Elemento.Elements(ElementoSep5).Value Is Nothing Then
+        If Elemento.Elements(ElementoPresionado).Value Is Nothing Then
             Opcion.Presionado = False
         Else
-            Opcion.Presionado = Elemento.Elements(ElementoSep5).Value
+            Opcion.Presionado = Elemento.Elements(ElementoPresionado).Value
         End If
 
-        If Elemento.Elements(ElementoSep6).Value Is Nothing Then
+        If Elemento.Elements(ElementoClienteEspecial).Value Is Nothing Then
             Opcion.ClienteEspecial = ""
         Else
-            Opcion.ClienteEspecial = Elemento.Elements(ElementoSep6).Value
+            Opcion.ClienteEspecial = Elemento.Elements(ElementoClienteEspecial).Value
             ' An empty ClienteEspecial element leaves the option as the XML set it. A non-empty
             ' one hides the option unless it equals V_ClienteEspecial. The option is still added
             ' to the collection and the dictionaries.

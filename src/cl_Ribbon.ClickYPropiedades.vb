@@ -23,24 +23,15 @@ Partial Public Class cl_Ribbon
 
 
     Public Sub prc_BotonClick(ByVal sender As Object, ByVal e As System.EventArgs)
-        Dim sandbox_x As Object
-        sandbox_x = New Object
-
         ' Only buttons, groups (through their dialog launcher) and split buttons are handled; any
         ' other sender is ignored.
-        If TypeOf sender Is C1.Win.C1Ribbon.RibbonButton Then
-            sandbox_x = CType(sender, RibbonButton)
-        ElseIf TypeOf sender Is C1.Win.C1Ribbon.RibbonGroup Then
-            sandbox_x = CType(sender, RibbonGroup)
-        ElseIf TypeOf sender Is C1.Win.C1Ribbon.RibbonSplitButton Then
-            sandbox_x = CType(sender, RibbonSplitButton)
-        Else
+        If Not (TypeOf sender Is RibbonButton OrElse TypeOf sender Is RibbonGroup OrElse TypeOf sender Is RibbonSplitButton) Then
             Exit Sub
         End If
 
         ' A click from a control whose tab is hidden raises no event. The Tab lookup is late
         ' bound, so it works on any of the three accepted types.
-        If sandbox_x.Tab.Visible = False Then
+        If sender.Tab.Visible = False Then
             Exit Sub
         End If
 
@@ -50,7 +41,7 @@ Partial Public Class cl_Ribbon
 
         ' A click on a contextual tab counts only while that tab is selected. A control on any
         ' other tab finds no entry here and is not checked.
-        oMenu = (From c As OpcionesMenu In ListaID Where (c.Tipo = OpcionesMenu.TipoControl.tTabContext AndAlso c.Objeto.Tabs(0) Is sandbox_x.Tab)).FirstOrDefault
+        oMenu = (From c As OpcionesMenu In ListaID Where (c.Tipo = OpcionesMenu.TipoControl.tTabContext AndAlso c.Objeto.Tabs(0) Is sender.Tab)).FirstOrDefault
 
         If oMenu.Tipo = OpcionesMenu.TipoControl.tTabContext Then
             If oMenu.Objeto.Tabs(0).selected = False Then
@@ -427,7 +418,6 @@ Partial Public Class cl_Ribbon
                     End If
                     Return MiOpcion(Nombre).Objeto.enabled
                 Catch ex As Exception
-                    ex = Nothing
                     Return False
                 End Try
             End If

@@ -40,10 +40,10 @@ Partial Public Class cl_Ribbon
             ' then fails, the label stays in the group and Nothing is returned.
             Grupo.Items.Add(MiEtiquetaAux)
             'Segunda parte
-            Dim NuevaOpcionSCombo As C1.Win.C1Ribbon.RibbonEditBox
-            NuevaOpcionSCombo = fnc_NuevoTipoConsulta(Clave)
-            Grupo.Items.Add(NuevaOpcionSCombo)
-            Return NuevaOpcionSCombo
+            Dim NuevaOpcionSEditBox As C1.Win.C1Ribbon.RibbonEditBox
+            NuevaOpcionSEditBox = fnc_NuevoTipoConsulta(Clave)
+            Grupo.Items.Add(NuevaOpcionSEditBox)
+            Return NuevaOpcionSEditBox
         Catch ex As Exception
             Return Nothing
         End Try
@@ -220,16 +220,15 @@ Partial Public Class cl_Ribbon
         Return MiTipoConsulta
     End Function
     Private Sub prc_MiTipoConsulta_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
-        ' ChrW(13) is Enter; every other key falls through to normal typing.
-        If e.KeyChar = ChrW(13) Then
+        ' Enter gives a carriage return; every other key falls through to normal typing.
+        If e.KeyChar = ControlChars.Cr Then
             Try
-                Dim at As New Object
-                at = CType(sender, C1.Win.C1Ribbon.RibbonEditBox)
+                Dim CajaConsulta As C1.Win.C1Ribbon.RibbonEditBox = CType(sender, C1.Win.C1Ribbon.RibbonEditBox)
                 ' Tag holds Clave, and Val turns it into the number compared with ID, so this
                 ' lookup relies on Clave being numeric text: Val("12") is 12, and text with no
                 ' leading digits gives 0.
-                Dim Opcion As OpcionesMenu = (From o In ListaID Where o.ID = Val(at.Tag) Take 1)(0)
-                prc_OpcionConsulta(Opcion, at.Text.ToString)
+                Dim Opcion As OpcionesMenu = (From o In ListaID Where o.ID = Val(CajaConsulta.Tag) Take 1)(0)
+                prc_OpcionConsulta(Opcion, CajaConsulta.Text.ToString)
 
             Catch ex As Exception
                 ' Any failure here, including a sender that is not a RibbonEditBox, is only shown

@@ -17,10 +17,10 @@ Partial Public Class cl_Ribbon
     Public Sub prc_TabsVisibles(TabsVisibles As TabsVisibles)
         ' Only tabs and contextual tabs are shown or hidden; their groups and buttons follow them.
         Dim L = From c In ListaID Where c.ID >= 10000 And (c.Tipo = OpcionesMenu.TipoControl.tTab Or c.Tipo = OpcionesMenu.TipoControl.tTabContext)
-        Dim W_POrDefecto As Boolean = True
+        Dim W_PorDefecto As Boolean = True
 
-        Dim W_1 As Integer = 0
-        Dim W_2 As Integer = 0
+        Dim W_Desde As Integer = 0
+        Dim W_Hasta As Integer = 0
         ' Shortcuts are cleared on every button first, so buttons outside the range set below keep
         ' no key.
         Dim L2 = From c In ListaID Where c.Tipo = OpcionesMenu.TipoControl.tBoton
@@ -42,70 +42,70 @@ Partial Public Class cl_Ribbon
                     Case TabsVisibles.Gestion
                         If I.ID >= 10000 And I.ID <= 19999 And I.Tipo = OpcionesMenu.TipoControl.tTab Then
                             I.Objeto.visible = True
-                            If W_POrDefecto = True Then
+                            If W_PorDefecto = True Then
                                 I.Objeto.selected = True
-                                W_POrDefecto = False
+                                W_PorDefecto = False
                             End If
                         Else : I.Objeto.visible = False
                         End If
-                        W_1 = 10000
-                        W_2 = 19999
+                        W_Desde = 10000
+                        W_Hasta = 19999
                     Case TabsVisibles.TPV
                         If I.ID >= 20000 And I.ID <= 29999 And I.Tipo = OpcionesMenu.TipoControl.tTab Then
                             I.Objeto.visible = True
-                            If W_POrDefecto = True Then
+                            If W_PorDefecto = True Then
                                 I.Objeto.selected = True
-                                W_POrDefecto = False
+                                W_PorDefecto = False
                             End If
                         Else : I.Objeto.visible = False
                         End If
-                        W_1 = 20000
-                        W_2 = 29999
+                        W_Desde = 20000
+                        W_Hasta = 29999
                     Case TabsVisibles.Contabilidad
                         If I.ID >= 30000 And I.ID <= 39999 And I.Tipo = OpcionesMenu.TipoControl.tTab Then
                             I.Objeto.visible = True
-                            If W_POrDefecto = True Then
+                            If W_PorDefecto = True Then
                                 I.Objeto.selected = True
-                                W_POrDefecto = False
+                                W_PorDefecto = False
                             End If
                         Else : I.Objeto.visible = False
                         End If
-                        W_1 = 30000
-                        W_2 = 39999
+                        W_Desde = 30000
+                        W_Hasta = 39999
                     Case TabsVisibles.Laboral
                         If I.ID >= 40000 And I.ID <= 49999 And I.Tipo = OpcionesMenu.TipoControl.tTab Then
                             I.Objeto.visible = True
-                            If W_POrDefecto = True Then
+                            If W_PorDefecto = True Then
                                 I.Objeto.selected = True
-                                W_POrDefecto = False
+                                W_PorDefecto = False
                             End If
                         Else : I.Objeto.visible = False
                         End If
-                        W_1 = 40000
-                        W_2 = 49999
+                        W_Desde = 40000
+                        W_Hasta = 49999
                     Case TabsVisibles.GestorSOL
                         If I.ID >= 50000 And I.ID <= 59999 And I.Tipo = OpcionesMenu.TipoControl.tTab Then
                             I.Objeto.visible = True
-                            If W_POrDefecto = True Then
+                            If W_PorDefecto = True Then
                                 I.Objeto.selected = True
-                                W_POrDefecto = False
+                                W_PorDefecto = False
                             End If
                         Else : I.Objeto.visible = False
                         End If
-                        W_1 = 50000
-                        W_2 = 59999
+                        W_Desde = 50000
+                        W_Hasta = 59999
                     Case TabsVisibles.EstimaSOL
                         If I.ID >= 60000 And I.ID <= 69999 And I.Tipo = OpcionesMenu.TipoControl.tTab Then
                             I.Objeto.visible = True
-                            If W_POrDefecto = True Then
+                            If W_PorDefecto = True Then
                                 I.Objeto.selected = True
-                                W_POrDefecto = False
+                                W_PorDefecto = False
                             End If
                         Else : I.Objeto.visible = False
                         End If
-                        W_1 = 60000
-                        W_2 = 69999
-                    ' Any other value hides every tab from 10000 up and leaves W_1 and W_2 at 0.
+                        W_Desde = 60000
+                        W_Hasta = 69999
+                    ' Any other value hides every tab from 10000 up and leaves W_Desde and W_Hasta at 0.
                     ' Then only ID 0 gets shortcuts, unless m_OpcionRibbon is set.
                     Case Else
                         If I.ID >= 10000 Then
@@ -119,11 +119,11 @@ Partial Public Class cl_Ribbon
 
         ' With m_OpcionRibbon set, shortcuts apply to IDs 0-99999 whatever module is shown.
         If m_OpcionRibbon <> "" Then
-            W_1 = 0
-            W_2 = 99999
+            W_Desde = 0
+            W_Hasta = 99999
         End If
 
-        Dim R = From c In ListaID Where c.ID >= W_1 And c.ID <= W_2 And c.Tipo = OpcionesMenu.TipoControl.tBoton And c.ShortCut <> ""
+        Dim R = From c In ListaID Where c.ID >= W_Desde And c.ID <= W_Hasta And c.Tipo = OpcionesMenu.TipoControl.tBoton And c.ShortCut <> ""
         For Each I In R
             If TypeOf I.Objeto Is RibbonButton Then
                 CType(I.Objeto, RibbonButton).ShortcutKeys = fnc_ShortCutKeys(I.ShortCut)
@@ -401,18 +401,18 @@ finP:
     End Function
     Private Function fnc_CreaEditBox(Grupo As RibbonGroup, Clave As String) As RibbonEditBox
         Try
-            Dim Combo As RibbonEditBox = fnc_NuevoEditBox(Clave)
-            Grupo.Items.Add(Combo)
-            Return Combo
+            Dim EditBox As RibbonEditBox = fnc_NuevoEditBox(Clave)
+            Grupo.Items.Add(EditBox)
+            Return EditBox
         Catch ex As Exception
             Return Nothing
         End Try
     End Function
     Private Function fnc_CreaNumBox(Grupo As RibbonGroup, Clave As String) As RibbonNumericBox
         Try
-            Dim Combo As RibbonNumericBox = fnc_NuevoNumBox(Clave)
-            Grupo.Items.Add(Combo)
-            Return Combo
+            Dim NumBox As RibbonNumericBox = fnc_NuevoNumBox(Clave)
+            Grupo.Items.Add(NumBox)
+            Return NumBox
         Catch ex As Exception
             Return Nothing
         End Try

@@ -159,8 +159,7 @@ Partial Public Class cl_Ribbon : Implements IDisposable
         Dim VarRet As C1Ribbon
 
         If RibbonAsociado.InvokeRequired Then
-            Dim Ret As New AsignarRibbonDelegado(AddressOf ad)
-            RibbonAsociado.Invoke(Ret, RibbonAsociado)
+            RibbonAsociado.Invoke(New AsignarRibbonDelegado(AddressOf prc_AsignarRibbon), RibbonAsociado)
             VarRet = MiRibbon
         Else
             VarRet = RibbonAsociado
@@ -168,7 +167,7 @@ Partial Public Class cl_Ribbon : Implements IDisposable
 
         Return VarRet
     End Function
-    Private Sub ad(ByVal RibbonAsociado As C1Ribbon)
+    Private Sub prc_AsignarRibbon(ByVal RibbonAsociado As C1Ribbon)
         MiRibbon = RibbonAsociado
     End Sub
 
@@ -212,8 +211,8 @@ Partial Public Class cl_Ribbon : Implements IDisposable
         Dim MiGrupo As New RibbonGroup
         Dim MiMenu As New RibbonMenu
         Dim SubMenu As New RibbonMenu
-        Dim MiToogleGrupo As RibbonToggleGroup = Nothing
-        Dim SubToogleGrupo As RibbonToggleGroup = Nothing
+        Dim MiToggleGrupo As RibbonToggleGroup = Nothing
+        Dim SubToggleGrupo As RibbonToggleGroup = Nothing
 
         Dim SplitBoton As New RibbonSplitButton
         Dim SplitBotonEnSplit As New RibbonSplitButton
@@ -306,9 +305,9 @@ Partial Public Class cl_Ribbon : Implements IDisposable
             ' Any entry of another kind closes the open toggle group. A toggle button joins the
             ' group only if it comes directly after the group entry or after other buttons of that
             ' group.
-            If ActualRibbon.Tipo <> OpcionesMenu.TipoControl.tToggleButton Then MiToogleGrupo = Nothing
+            If ActualRibbon.Tipo <> OpcionesMenu.TipoControl.tToggleButton Then MiToggleGrupo = Nothing
             ' The same rule applies to toggle groups inside popups.
-            If ActualRibbon.Tipo <> OpcionesMenu.TipoControl.tToggleButtonEnPopUp Then SubToogleGrupo = Nothing
+            If ActualRibbon.Tipo <> OpcionesMenu.TipoControl.tToggleButtonEnPopUp Then SubToggleGrupo = Nothing
             Select Case ActualRibbon.Tipo
                 Case OpcionesMenu.TipoControl.tTab
                     MiTab = fnc_CreaTab(ActualRibbon.Nombre, Nothing)
@@ -413,11 +412,11 @@ Partial Public Class cl_Ribbon : Implements IDisposable
                     End If
 
                 Case OpcionesMenu.TipoControl.tToggleGroup
-                    MiToogleGrupo = fnc_CreaToggleGroup(MiGrupo, ActualRibbon.Nombre)
+                    MiToggleGrupo = fnc_CreaToggleGroup(MiGrupo, ActualRibbon.Nombre)
 
                 Case OpcionesMenu.TipoControl.tToggleButton
-                    If MiToogleGrupo IsNot Nothing Then
-                        fnc_CreaToggleBoton(MiToogleGrupo, ActualRibbon.Nombre, ActualRibbon.Presionado)
+                    If MiToggleGrupo IsNot Nothing Then
+                        fnc_CreaToggleBoton(MiToggleGrupo, ActualRibbon.Nombre, ActualRibbon.Presionado)
                     Else
                         fnc_CreaToggleBoton(MiGrupo, ActualRibbon.Nombre, ActualRibbon.Presionado)
                     End If
@@ -427,17 +426,17 @@ Partial Public Class cl_Ribbon : Implements IDisposable
                     ' hangs from the current menu, if there is one.
                     If FuncionActual = OpcionesMenu.TipoControl.tSplitBoton Then
                         If SplitBoton IsNot Nothing Then
-                            SubToogleGrupo = fnc_CreaToggleGroup(SplitBoton, ActualRibbon.Nombre)
+                            SubToggleGrupo = fnc_CreaToggleGroup(SplitBoton, ActualRibbon.Nombre)
                         End If
                     ElseIf MiMenu IsNot Nothing Then
-                        SubToogleGrupo = fnc_CreaToggleGroup(MiMenu, ActualRibbon.Nombre)
+                        SubToggleGrupo = fnc_CreaToggleGroup(MiMenu, ActualRibbon.Nombre)
                     End If
 
                 Case OpcionesMenu.TipoControl.tToggleButtonEnPopUp
                     ' An open toggle group inside a popup takes priority over the split and menu
                     ' rules below.
-                    If SubToogleGrupo IsNot Nothing Then
-                        fnc_CreaToggleBoton(SubToogleGrupo, ActualRibbon.Nombre, ActualRibbon.Presionado)
+                    If SubToggleGrupo IsNot Nothing Then
+                        fnc_CreaToggleBoton(SubToggleGrupo, ActualRibbon.Nombre, ActualRibbon.Presionado)
                     ElseIf FuncionActual = OpcionesMenu.TipoControl.tSplitBoton Or (FuncionActual = OpcionesMenu.TipoControl.tSplitEnSplit And ActualRibbon.IDPadre = 0) Then
                         FuncionActual = OpcionesMenu.TipoControl.tSplitBoton
                         If ActualRibbon.Separador Then
