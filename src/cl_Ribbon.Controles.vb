@@ -83,9 +83,7 @@ Partial Public Class cl_Ribbon
         End If
         MiComboAux.Tag = Clave
 
-        ' Objeto receives whatever fnc_Clonar returns; the control handed back and placed in the
-        ' ribbon is MiComboAux itself.
-        Opcion.Objeto = fnc_Clonar(MiComboAux)
+        Opcion.Objeto = MiComboAux
         ' Collection.Add throws on a duplicate key, so a Clave built twice is recorded only once
         ' and the first entry in F_ID stays.
         If Not F_ID.Contains(Clave) Then _
@@ -119,7 +117,7 @@ Partial Public Class cl_Ribbon
         End If
         MiEditBoxAux.Tag = Clave
 
-        Opcion.Objeto = fnc_Clonar(MiEditBoxAux)
+        Opcion.Objeto = MiEditBoxAux
         If Not F_ID.Contains(Clave) Then _
             F_ID.Add(Opcion, Clave)
         Return MiEditBoxAux
@@ -152,7 +150,7 @@ Partial Public Class cl_Ribbon
         End If
         MiNumBoxAux.Tag = Clave
 
-        Opcion.Objeto = fnc_Clonar(MiNumBoxAux)
+        Opcion.Objeto = MiNumBoxAux
         If Not F_ID.Contains(Clave) Then _
             F_ID.Add(Opcion, Clave)
         Return MiNumBoxAux
@@ -182,7 +180,7 @@ Partial Public Class cl_Ribbon
         End If
         MiColorPickerAux.Tag = Clave
 
-        Opcion.Objeto = fnc_Clonar(MiColorPickerAux)
+        Opcion.Objeto = MiColorPickerAux
         If Not F_ID.Contains(Clave) Then _
             F_ID.Add(Opcion, Clave)
         Return MiColorPickerAux
@@ -196,7 +194,7 @@ Partial Public Class cl_Ribbon
         NuevoLabel.Visible = Opcion.Visible
         NuevoLabel.Tag = Clave
 
-        Opcion.Objeto = fnc_Clonar(NuevoLabel)
+        Opcion.Objeto = NuevoLabel
         If Not F_ID.Contains(Clave) Then _
             F_ID.Add(Opcion, Clave)
         Return NuevoLabel
@@ -214,7 +212,7 @@ Partial Public Class cl_Ribbon
         ' Pressing Enter in this box runs the option's query through prc_MiTipoConsulta_KeyPress.
         AddHandler MiTipoConsulta.KeyPress, AddressOf prc_MiTipoConsulta_KeyPress
 
-        Opcion.Objeto = fnc_Clonar(MiTipoConsulta)
+        Opcion.Objeto = MiTipoConsulta
         If Not F_ID.Contains(Clave) Then _
             F_ID.Add(Opcion, Clave)
         Return MiTipoConsulta
@@ -265,10 +263,9 @@ Partial Public Class cl_Ribbon
 
         NuevoSplitBoton.Tag = Clave
 
-        ' The click and drop-down handlers are attached before fnc_Clonar is called.
         AddHandler NuevoSplitBoton.Click, AddressOf prc_BotonClick
         AddHandler NuevoSplitBoton.DropDown, AddressOf prc_DropDownSplit
-        Opcion.Objeto = fnc_Clonar(NuevoSplitBoton)
+        Opcion.Objeto = NuevoSplitBoton
         If Not F_ID.Contains(Clave) Then _
             F_ID.Add(Opcion, Clave)
         Return NuevoSplitBoton
@@ -339,7 +336,7 @@ Partial Public Class cl_Ribbon
         ToggleBoton.Pressed = Pressed 'Le asigno el valor que me envían
         AddHandler ToggleBoton.Click, AddressOf prc_BotonClick
 
-        Opcion.Objeto = fnc_Clonar(ToggleBoton)
+        Opcion.Objeto = ToggleBoton
         If Not F_ID.Contains(Clave) Then _
             F_ID.Add(Opcion, Clave)
         Return ToggleBoton

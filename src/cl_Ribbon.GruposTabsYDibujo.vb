@@ -48,8 +48,7 @@ Partial Public Class cl_Ribbon
         Boton.Tag = Clave
         AddHandler Boton.DropDown, AddressOf Me.prc_DropDownMenu
 
-        ' Objeto receives the result of fnc_Clonar, not Boton itself.
-        MiOpcion.Objeto = fnc_Clonar(Boton)
+        MiOpcion.Objeto = Boton
         ' Collection.Add raises an error on a duplicate key, so a key already registered in F_ID
         ' is not added again.
         If Me.F_ID.Contains(Clave) = False Then
@@ -116,7 +115,7 @@ Partial Public Class cl_Ribbon
 
         Grupo.Tag = Clave
 
-        MiOpcion.Objeto = fnc_Clonar(Grupo)
+        MiOpcion.Objeto = Grupo
         If F_ID.Contains(Clave) = False Then
             F_ID.Add(MiOpcion, Clave)
         End If
@@ -137,7 +136,7 @@ Partial Public Class cl_Ribbon
             .AllowAllButtonsUp = False
         End With
         ToggleGroup.Tag = Clave
-        MiOpcion.Objeto = fnc_Clonar(ToggleGroup)
+        MiOpcion.Objeto = ToggleGroup
         If F_ID.Contains(Clave) = False Then
             F_ID.Add(MiOpcion, Clave)
         End If
@@ -156,7 +155,7 @@ Partial Public Class cl_Ribbon
             .AllowAllButtonsUp = False
         End With
         ToggleGroup.Tag = Clave
-        MiOpcion.Objeto = fnc_Clonar(ToggleGroup)
+        MiOpcion.Objeto = ToggleGroup
         If F_ID.Contains(Clave) = False Then
             F_ID.Add(MiOpcion, Clave)
         End If
@@ -175,7 +174,7 @@ Partial Public Class cl_Ribbon
             .AllowAllButtonsUp = False
         End With
         ToggleGroup.Tag = Clave
-        MiOpcion.Objeto = fnc_Clonar(ToggleGroup)
+        MiOpcion.Objeto = ToggleGroup
         If F_ID.Contains(Clave) = False Then
             F_ID.Add(MiOpcion, Clave)
         End If
@@ -271,7 +270,7 @@ Partial Public Class cl_Ribbon
 
         TabContextual.Tag = Clave
 
-        MiOpcion.Objeto = fnc_Clonar(TabContextual)
+        MiOpcion.Objeto = TabContextual
         If F_ID.Contains(Clave) = False Then
             F_ID.Add(MiOpcion, Clave)
         End If
@@ -302,7 +301,7 @@ Partial Public Class cl_Ribbon
             TabContextual.Tabs.Add(Tab)
         End If
         Tab.Tag = Clave
-        MiOpcion.Objeto = fnc_Clonar(Tab)
+        MiOpcion.Objeto = Tab
 
         If F_ID.Contains(Clave) = False Then
             F_ID.Add(MiOpcion, Clave)

@@ -322,13 +322,6 @@ finP:
 
     End Function
 
-    ''' <summary>
-    ''' Returns the same reference; no copy is made.
-    ''' </summary>
-    Private Function fnc_Clonar(obj As Object) As Object
-        Return obj
-    End Function
-
 
     Private Function fnc_NuevoBoton(Clave As String) As RibbonButton
         TimBotones.Reset() : TimBotones.Start()
@@ -368,7 +361,7 @@ finP:
         AddHandler Boton.Click, AddressOf prc_BotonClick
         ' Storing the button on the entry lets prc_TabsVisibles change its visibility and shortcut
         ' later.
-        Menu.Objeto = fnc_Clonar(Boton)
+        Menu.Objeto = Boton
         ' An existing key is never added twice.
         If Not F_ID.Contains(Clave) Then F_ID.Add(Menu, Clave)
         TimBotonesSuma += TimBotones.ElapsedTicks
