@@ -672,7 +672,7 @@ Module CrearOpcionesMenu
 
         ' Tipo must hold the numeric value of TipoControl. Without the element it is 0.
         If Elemento.Elements(ElementoTipo).Value Is Nothing Then
-            Opcion.Tipo = 0
+            Opcion.Tipo = OpcionesMenu.TipoControl.tBoton
         Else
             Opcion.Tipo = Elemento.Elements(ElementoTipo).Value
         End If

@@ -44,10 +44,6 @@ Public Class cl_CierreLateral
             Dim cp As CreateParams = MyBase.CreateParams
             Dim WS_EX_NOACTIVATE As Long = &H8000000L
             Dim WS_EX_TOOLWINDOW As Long = &H80L
-            Dim WS_ACTIVECAPTION As Long = &H8L
-            Dim WS_VISIBLE As Long = &H10000000L
-            Dim WS_CHILD As Long = &H40000000L
-            Dim WS_THICKFRAME As Long = &H40000L
 
             ' WS_EX_NOACTIVATE keeps a click on the tab from taking focus from the active window,
             ' and WS_EX_TOOLWINDOW keeps it out of the taskbar and Alt+Tab.

@@ -136,7 +136,6 @@ Public Class cl_Iconos
     Private Function fnc_BuscaIcono(ByVal Tipo As TipoIcono) As Icon
         Dim Index As Integer
         Dim ValorIndice As Integer
-        Dim sz As Size
         Dim Tamanos As ArrayList = fnc_TamasIco()
 
         ValorIndice = 0     ''Valor inicial para las resoluciones
@@ -145,13 +144,12 @@ Public Class cl_Iconos
         ' The last matching entry wins; if none matches, entry 0 is used, and with no entries at
         ' all icons(0) throws.
         For Each s As Size In Tamanos
-            sz = DirectCast(s, System.Drawing.Size)
             If Tipo = TipoIcono.Size32 Then
-                If (sz.Width = 32) And (sz.Height = 32) Then
+                If (s.Width = 32) And (s.Height = 32) Then
                     ValorIndice = Index
                 End If
             Else
-                If (sz.Width = 16) And (sz.Height = 16) Then
+                If (s.Width = 16) And (s.Height = 16) Then
                     ValorIndice = Index
                 End If
             End If

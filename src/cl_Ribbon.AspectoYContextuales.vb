@@ -154,8 +154,8 @@ Partial Public Class cl_Ribbon
                                 For Each Hijo In CType(ele, C1.Win.C1Ribbon.RibbonSplitButton).Items
                                     If TypeOf Hijo Is RibbonButton Then
                                         'Defino la opcion
-                                        If Microsoft.VisualBasic.Left(CStr(Hijo.Name), 1) = "s" Then
-                                            LaOpcion = MiOpcion(CType(Microsoft.VisualBasic.Right(CStr(Hijo.Name), CInt(Hijo.Name.Length - 1)), Integer))
+                                        If Microsoft.VisualBasic.Left(Hijo.Name, 1) = "s" Then
+                                            LaOpcion = MiOpcion(CType(Microsoft.VisualBasic.Right(Hijo.Name, Hijo.Name.Length - 1), Integer))
                                         Else
                                             LaOpcion = MiOpcion(Hijo.Name)
                                         End If
@@ -286,8 +286,8 @@ Partial Public Class cl_Ribbon
             ' The strings are converted implicitly to Integer. Any failure is swallowed by the
             ' empty Catch and the panel keeps its colour. That includes fewer than three parts, a
             ' non-numeric part or a value outside 0 to 255.
-            If Not (panBUS.BackColor = Color.FromArgb(MiArreglo(0).ToString, MiArreglo(1).ToString, MiArreglo(2).ToString)) Then
-                panBUS.BackColor = Color.FromArgb(MiArreglo(0).ToString, MiArreglo(1).ToString, MiArreglo(2).ToString)
+            If Not (panBUS.BackColor = Color.FromArgb(MiArreglo(0), MiArreglo(1), MiArreglo(2))) Then
+                panBUS.BackColor = Color.FromArgb(MiArreglo(0), MiArreglo(1), MiArreglo(2))
             End If
         Catch ex As Exception
 

@@ -139,7 +139,7 @@ Partial Public Class cl_Ribbon
             ' Lets the list close and repaint before the button action runs, since that action
             ' may open forms.
             Application.DoEvents()
-            Dim seleccionado As Integer = CInt(Me.cmbBUS.Seleccionado)
+            Dim seleccionado As Integer = Me.cmbBUS.Seleccionado
             ' A value of zero or less means no option was chosen, so no button fires.
             If seleccionado > 0 Then
                 Dim opc As OpcionesMenu = Me.MiOpcion(seleccionado)

@@ -33,12 +33,12 @@ Partial Public Class cl_Ribbon
                 ' Each image is cloned into the control before the temporary bitmap is disposed.
                 ' Any failure while loading icons is ignored and the button keeps no image.
                 Dim bmp As Image = fnc_Icono(MiOpcion.Icono, 0, True, True).ToBitmap
-                Boton.SmallImage = CType(bmp.Clone, Image)
+                Boton.SmallImage = bmp.Clone
                 bmp.Dispose()
-                ' A large image is only set when TamaIco is 1.
-                If MiOpcion.TamaIco = 1 Then
+                ' A large image is only set for TamanoIcono.Grande.
+                If MiOpcion.TamaIco = TamanoIcono.Grande Then
                     bmp = fnc_Icono(MiOpcion.Icono, 1, True, False).ToBitmap
-                    Boton.LargeImage = CType(bmp.Clone, Image)
+                    Boton.LargeImage = bmp.Clone
                     bmp.Dispose()
                 End If
             Catch ex As System.Exception
@@ -413,16 +413,16 @@ Partial Public Class cl_Ribbon
             End If
 
             'DrawBackground dibuja el fondo
-            e.Graphics.DrawString(CType(sender, Object).Text,
+            e.Graphics.DrawString(sender.Text,
                               FuenteRibbon,
-                              IIf(CType(sender, Object).enabled = False, FuenteBrochaPopupDisabled, FuenteBrochaPopup),
+                              IIf(sender.enabled = False, FuenteBrochaPopupDisabled, FuenteBrochaPopup),
                               New PointF(TextoPosX, e.Bounds.Top + 2))
-            If MostrarShortCut And CType(sender, Object).ShortcutKeyDisplayString <> "" Then
+            If MostrarShortCut And sender.ShortcutKeyDisplayString <> "" Then
                 ' The shortcut is right-aligned, ending 5 pixels before the item's right edge.
-                e.Graphics.DrawString(CType(sender, Object).ShortcutKeyDisplayString,
+                e.Graphics.DrawString(sender.ShortcutKeyDisplayString,
                               FuenteRibbon,
-                              IIf(CType(sender, Object).enabled = False, FuenteBrochaPopupDisabled, FuenteBrochaPopup),
-                              New PointF(e.Bounds.Right - (GraficoFuentes.MeasureString(CType(sender, Object).ShortcutKeyDisplayString, FuenteRibbon).Width + 5), e.Bounds.Top + 2 _
+                              IIf(sender.enabled = False, FuenteBrochaPopupDisabled, FuenteBrochaPopup),
+                              New PointF(e.Bounds.Right - (GraficoFuentes.MeasureString(sender.ShortcutKeyDisplayString, FuenteRibbon).Width + 5), e.Bounds.Top + 2 _
                                          )
                              )
             End If

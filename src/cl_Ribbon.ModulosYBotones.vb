@@ -349,7 +349,7 @@ finP:
             Try
                 Dim W_Imagen = fnc_Icono(Menu.Icono, 0, True, True).ToBitmap
                 Boton.SmallImage = W_Imagen.Clone : W_Imagen.Dispose()
-                If Menu.TamaIco = 1 Then
+                If Menu.TamaIco = TamanoIcono.Grande Then
                     W_Imagen = fnc_Icono(Menu.Icono, 1, True).ToBitmap
                     Boton.LargeImage = W_Imagen.Clone : W_Imagen.Dispose()
                 End If

@@ -475,7 +475,7 @@ Partial Public Class cl_Ribbon : Implements IDisposable
                 Dim Texto() As String = ColorText.Split(";")
                 Dim ColorFuente As Color
 
-                ColorFuente = Color.FromArgb(CInt(Texto(0).ToString), CInt(Texto(1).ToString), CInt(Texto(2).ToString))
+                ColorFuente = Color.FromArgb(CInt(Texto(0)), CInt(Texto(1)), CInt(Texto(2)))
                 Dim Busqueda As New Clase_RibbonTextBusqueda(Me, ColorFuente)
                 MiRibbon.ConfigToolBar.Items.Add(Busqueda)
             End If
