@@ -153,13 +153,13 @@ Module CrearOpcionesMenu
         Dim Opcion As OpcionesMenu = Nothing
         Dim Lista As New Collection
 
-        Dim ElementraizXML As XName = "NombreOpcion"
+        Dim ElementoRaizXML As XName = "NombreOpcion"
         Dim ElementosXML As XName = "Tab"
         Dim SubElementosXML As XName = "Opcion"
 
         ' NombreOpcion, Tab and Opcion are matched without a namespace, so this relies on the
         ' namespace being stripped in fnc_OpcionesMenu.
-        For Each GrupoOpciones As XElement In XMLMenu.Descendants(ElementraizXML)
+        For Each GrupoOpciones As XElement In XMLMenu.Descendants(ElementoRaizXML)
 
             ' The name is taken from the first attribute whatever it is called. A NombreOpcion
             ' element with no attributes makes FirstAttribute Nothing and this line throws.

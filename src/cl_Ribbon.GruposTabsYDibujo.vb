@@ -59,9 +59,9 @@ Partial Public Class cl_Ribbon
     Private Function fnc_CreaPopUpBoton(ByVal Boton As RibbonMenu,
                                         ByVal Clave As String) As RibbonMenu
         Try
-            Dim btnMes As RibbonMenu = fnc_NuevoRibbonMenu(Clave)
-            Boton.Items.Add(btnMes)
-            Return btnMes
+            Dim NuevoMenu As RibbonMenu = fnc_NuevoRibbonMenu(Clave)
+            Boton.Items.Add(NuevoMenu)
+            Return NuevoMenu
         Catch ex As System.Exception
             Return Nothing
         End Try
@@ -69,9 +69,9 @@ Partial Public Class cl_Ribbon
     Private Function fnc_CreaPopUpBoton(ByVal Boton As RibbonSplitButton,
                                         ByVal Clave As String) As RibbonMenu
         Try
-            Dim btnMes As RibbonMenu = fnc_NuevoRibbonMenu(Clave)
-            Boton.Items.Add(btnMes)
-            Return btnMes
+            Dim NuevoMenu As RibbonMenu = fnc_NuevoRibbonMenu(Clave)
+            Boton.Items.Add(NuevoMenu)
+            Return NuevoMenu
         Catch ex As System.Exception
             Return Nothing
         End Try
@@ -79,9 +79,9 @@ Partial Public Class cl_Ribbon
     Private Function fnc_CreaPopUpBoton(ByVal Grupo As RibbonGroup,
                                         ByVal Clave As String) As RibbonMenu
         Try
-            Dim btnMes As RibbonMenu = fnc_NuevoRibbonMenu(Clave)
-            Grupo.Items.Add(btnMes)
-            Return btnMes
+            Dim NuevoMenu As RibbonMenu = fnc_NuevoRibbonMenu(Clave)
+            Grupo.Items.Add(NuevoMenu)
+            Return NuevoMenu
         Catch ex As System.Exception
             Return Nothing
         End Try
