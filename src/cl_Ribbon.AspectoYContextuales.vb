@@ -48,7 +48,6 @@ Partial Public Class cl_Ribbon
         'DEFINCION DE COLORES PARA FONDOS
         Dim ColorBase As Color = cl_Ribbon.ColorBaseRibbon
         Dim ColorLight As Color = cl_Ribbon.ColorLightRibbon
-        Dim ColorOscuro As Color = cl_Ribbon.ColorHotRibbon
         'FONDOS PARA LA APP EN GENERAL 
         MiRibbon.RibbonStyle.ColorSet(CType(1, StyleColor)) = ColorBase
         MiRibbon.RibbonStyle.ColorSet(CType(6, StyleColor)) = ColorBase

@@ -216,15 +216,14 @@ Partial Public Class cl_Ribbon
     End Function
     Public Function fnc_EliminarBotonesDinamicoToggleGroup(ByVal IDPadre As Integer, ByVal ComienzoNombre As String) As Boolean
         Dim MiID As OpcionesMenu = MiOpcion(IDPadre)
-        Dim parametro As String = ComienzoNombre
         If TypeOf MiID.Objeto Is RibbonToggleGroup Then
 
             ' ToArray takes a snapshot, so removing entries from ListaID inside the loop does not
             ' disturb the iteration. The name match is a prefix match among this group's buttons.
-            Dim MiModelo As OpcionesMenu() = Me.ListaID.FindAll(Function(z) z.IDPadre = IDPadre AndAlso z.Nombre.StartsWith(parametro)).ToArray
-            If MiModelo.Length > 0 Then
+            Dim BotonesDinamicos As OpcionesMenu() = Me.ListaID.FindAll(Function(z) z.IDPadre = IDPadre AndAlso z.Nombre.StartsWith(ComienzoNombre)).ToArray
+            If BotonesDinamicos.Length > 0 Then
                 Dim MiControl As OpcionesMenu
-                For Each MiControl In MiModelo
+                For Each MiControl In BotonesDinamicos
                     ' Each dynamic button lives in F_IDAux, ListaID and the group's items. All
                     ' three are removed together to keep them in step.
                     Me.F_IDAux.Remove(MiControl.Nombre)
