@@ -105,8 +105,8 @@ Partial Public Class cl_Ribbon
                         End If
                         W_Desde = 60000
                         W_Hasta = 69999
-                    ' Any other value hides every tab from 10000 up and leaves W_Desde and W_Hasta at 0.
-                    ' Then only ID 0 gets shortcuts, unless m_OpcionRibbon is set.
+                    ' Any other value hides every tab from 10000 up and leaves W_Desde and W_Hasta
+                    ' at 0. Then only ID 0 gets shortcuts, unless m_OpcionRibbon is set.
                     Case Else
                         If I.ID >= 10000 Then
                             I.Objeto.visible = False
